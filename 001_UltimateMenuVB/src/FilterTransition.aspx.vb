@@ -1,0 +1,32 @@
+''' <summary>
+''' No server code sets the menu here; both handlers only run designer setup.
+''' </summary>
+Public Class FilterTransition
+    Inherits System.Web.UI.Page
+
+#Region " Web Form Designer Generated Code "
+
+	'This call is required by the Web Form Designer.
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+    End Sub
+    ''' <summary>
+    ''' This field name must match the menu's ID in the markup.
+    ''' </summary>
+    Protected WithEvents umFT As Karamasoft.WebControls.UltimateMenu
+
+	''' <summary>
+	''' Init runs before Load, so designer setup always comes first.
+	''' </summary>
+	Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+		'CODEGEN: This method call is required by the Web Form Designer
+		'Do not modify it using the code editor.
+		InitializeComponent()
+	End Sub
+
+#End Region
+
+	Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+		'Put user code to initialize the page here
+    End Sub
+
+End Class
