@@ -12,6 +12,7 @@ dotnet build 001_UltimateMenuVB/src/UltimateMenuVB.vbproj -nologo -v q
 dotnet build 002_MenuDesigner/src/MenuDesigner.vbproj -nologo -v q
 run=$(mktemp -d)
 mkdir -p "$run/tmp"
+chmod 755 "$run"; chmod 1777 "$run/tmp" # nginx workers buffer large posts there
 cat > "$run/nginx.conf" <<CONF
 daemon off;
 pid $run/nginx.pid;

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" AutoEventWireup="false" Inherits="MenuDesigner.MenuDesignerPage" %>
+<%@ Page Language="C#" AutoEventWireup="false" ValidateRequest="false" Inherits="MenuDesigner.MenuDesignerPage" %>
 <%@ Register TagPrefix="um" Namespace="Karamasoft.WebControls" Assembly="MenuControl" %>
 <%@ Register TagPrefix="iewc" Namespace="Microsoft.Web.UI.WebControls" Assembly="WebUIControls" %>
 <html>

@@ -1,0 +1,168 @@
+' The designer page's jobs, over HTTP against the running designer site, posting as a browser does
+Public Class DesignerTests
+
+    Private Function OpenDesigner(Optional ByVal query As String = "") As Browser
+        Dim b As New Browser
+        b.Open("/designer/MenuDesignerPage.aspx" & query)
+        Return b
+    End Function
+
+    Private Shared Function Status(ByVal b As Browser) As String
+        Return Regex.Match(b.Html, "<span id=""lblStatus"">(.*?)</span>", RegexOptions.Singleline).Groups(1).Value
+    End Function
+
+    Private Shared Function MenuXml(ByVal b As Browser) As String
+        Return HttpUtility.HtmlDecode(Regex.Match(b.Html, "<textarea[^>]*name=""txtXml""[^>]*>\r?\n?(.*?)</textarea>", RegexOptions.Singleline).Groups(1).Value)
+    End Function
+
+    Private Shared Function SelectedTab(ByVal b As Browser) As String
+        Return Regex.Match(b.Html, "<a [^>]*__doPostBack\(&#39;ts&#39;,&#39;\d&#39;\)[^>]*class=""selected""><b>(\w+)</b>").Groups(1).Value
+    End Function
+
+    ' Adds items under the selected node, then under the root: Item1 (with sub-item Item2) and Item3
+    Private Function DesignerWithItems() As Browser
+        Dim b As Browser = OpenDesigner()
+        b.ClickImage("ibAddItem")
+        b.ClickImage("ibAddItem")
+        b.Post("tv", "0")
+        b.ClickImage("ibAddItem")
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub OpensWithBlankMenuAndMenuTab()
+        Dim b As Browser = OpenDesigner()
+        Assert.Equal("<Menu><Group /></Menu>", MenuXml(b))
+        Assert.Matches("class=""selected""><b>Menu</b></a></li></ul>", b.Html)
+        Assert.Equal("Menu", SelectedTab(b))
+        Assert.Contains("name=""mp$ddlMenu_Layout""", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub AddsAndDeletesItemsButNotTheRoot()
+        Dim b As Browser = DesignerWithItems()
+        Assert.Equal("<Menu><Group><Item ID=""Item1"" Caption=""New Item""><Group><Item ID=""Item2"" Caption=""New Item"" /></Group></Item><Item ID=""Item3"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
+        Assert.Equal("Item", SelectedTab(b))
+        Assert.Contains("'0.1';h.form.submit();return false;"" class=""selected""", b.Html)
+        b.Post("tv", "0.0.0")
+        b.ClickImage("ibDelete")
+        Assert.Equal("<Menu><Group><Item ID=""Item1"" Caption=""New Item"" /><Item ID=""Item3"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
+        Assert.Contains("'0.0';h.form.submit();return false;"" class=""selected""", b.Html)
+        b.Post("tv", "0")
+        b.ClickImage("ibDelete")
+        Assert.Equal("Menu root can't be removed.", Status(b))
+    End Sub
+
+    <Fact>
+    Public Sub MovesItemsAndRefusesImpossibleMoves()
+        Dim b As Browser = OpenDesigner()
+        b.ClickImage("ibAddItem")
+        b.Post("tv", "0")
+        b.ClickImage("ibAddItem")
+        b.ClickImage("ibMoveDown")
+        Assert.Equal("Item can't move down.", Status(b))
+        b.ClickImage("ibMoveUp")
+        Assert.Equal("<Menu><Group><Item ID=""Item2"" Caption=""New Item"" /><Item ID=""Item1"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
+        b.ClickImage("ibMoveUp")
+        Assert.Equal("Item can't move up.", Status(b))
+        b.ClickImage("ibMoveRight")
+        Assert.Equal("Item can't move right.", Status(b))
+        b.ClickImage("ibMoveLeft")
+        Assert.Equal("Item can't move left.", Status(b))
+        b.ClickImage("ibMoveDown")
+        b.ClickImage("ibMoveRight")
+        Assert.Equal("<Menu><Group><Item ID=""Item1"" Caption=""New Item""><Group><Item ID=""Item2"" Caption=""New Item"" /></Group></Item></Group></Menu>", MenuXml(b))
+        b.ClickImage("ibMoveLeft")
+        Assert.Equal("<Menu><Group><Item ID=""Item1"" Caption=""New Item"" /><Item ID=""Item2"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
+    End Sub
+
+    <Fact>
+    Public Sub SelectingANodeShowsGroupOrItemTab()
+        Dim b As Browser = DesignerWithItems()
+        b.Post("tv", "0.0")
+        Assert.Equal("Group", SelectedTab(b))
+        Assert.Contains("name=""mp$ddlGroup_Layout""", b.Html)
+        b.Post("tv", "0.0.0")
+        Assert.Equal("Item", SelectedTab(b))
+        Assert.Matches("name=""mp\$txtItem_Caption"" type=""text"" value=""New Item""|value=""New Item""[^>]*name=""mp\$txtItem_Caption""", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub EditsMenuGroupAndItemProperties()
+        Dim b As Browser = DesignerWithItems()
+        b.Post("tv", "0.0.0")
+        b.Post("mp$txtItem_Caption", "File")
+        Assert.Contains("<b>File</b>", b.Html)
+        b.Post("mp$txtItem_URL", "a.aspx")
+        Assert.Contains("<Item ID=""Item2"" Caption=""File"" URL=""a.aspx"" />", MenuXml(b))
+        Assert.Contains("<a href=""a.aspx"">File</a>", b.Html)
+        b.Post("tv", "0.0")
+        b.Post("mp$ddlGroup_Filter", "Shadow")
+        Assert.Contains("<Group Filter=""Shadow"">", MenuXml(b))
+        Assert.Contains("name=""mp$txtGroup_Filter_Shadow_Color""", b.Html)
+        b.Post("mp$ddlGroup_Layout", "Horizontal")
+        Assert.Contains("<Group Filter=""Shadow"" Layout=""Horizontal"">", MenuXml(b))
+        b.Post("tv", "0")
+        Assert.DoesNotContain("name=""mp$txtMenu_ContextMenuSourceID""", b.Html)
+        b.Post("mp$ddlMenu_ContextMenu", "True")
+        Assert.Contains("name=""mp$txtMenu_ContextMenuSourceID""", b.Html)
+        b.Post("mp$ddlMenu_Layout", "Vertical")
+        Assert.StartsWith("<Menu ContextMenu=""True"" Layout=""Vertical"">", MenuXml(b))
+        Assert.Contains("<div id=""um"" class=""menu"" ContextMenu=""True"" Layout=""Vertical"">", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub SavesMenuWithCssAndOpensItAgain()
+        Dim folder As String = "/tmp/menus-" & Guid.NewGuid().ToString("N")
+        Directory.CreateDirectory(folder)
+        Dim menuFile As String = folder.Replace("/", "\") & "\Menu.xml"
+        Dim b As Browser = OpenDesigner()
+        b.ClickImage("ibAddItem")
+        b.Post("tv", "0")
+        b.Post("mp$txtMenu_CssFile", "Menu.css")
+        b.ClickImage("ibSaveMenu", "BrowseText", menuFile, "txtMenuCss", ".menu { color: red }")
+        Assert.Equal("", Status(b))
+        Assert.Contains("Caption=""New Item""", File.ReadAllText(folder & "/Menu.xml"))
+        Assert.Equal(".menu { color: red }", File.ReadAllText(folder & "/Menu.css"))
+
+        b = OpenDesigner("?menuFile=" & HttpUtility.UrlEncode(menuFile))
+        Assert.Equal("<Menu CssFile=""Menu.css""><Group><Item ID=""Item1"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
+        Assert.Contains(">New Item</a>", b.Html)
+        Assert.Contains("value=""Menu.css""", b.Html)
+        Assert.Contains(".menu { color: red }</textarea>", b.Html)
+
+        b = OpenDesigner()
+        b.ClickImage("ibOpenMenu", "BrowseText", menuFile)
+        Assert.Contains("<Item ID=""Item1"" Caption=""New Item"" />", MenuXml(b))
+        b.ClickImage("ibOpenMenu", "BrowseText", folder & "\Missing.xml")
+        Assert.Equal("Menu XML file not found.", Status(b))
+        Directory.Delete(folder, True)
+    End Sub
+
+    <Fact>
+    Public Sub RefreshShowsEditedCssInPreview()
+        Dim b As Browser = OpenDesigner()
+        b.ClickImage("ibRefreshMenu", "txtMenuCss", ".menu li { margin: 2px }")
+        Assert.Contains("<style type=""text/css"">.menu li { margin: 2px }</style>", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub PreviewItemPostsBackItsValue()
+        Dim b As Browser = OpenDesigner()
+        b.ClickImage("ibAddItem")
+        b.Post("mp$txtItem_PostBackValue", "pb1")
+        Assert.Contains("__doPostBack(&#39;um&#39;,&#39;pb1&#39;)", b.Html)
+        b.PostBack("um", "pb1")
+        Assert.Equal("PostBackValue: pb1", Status(b))
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseButtonsNeedConnectionStringAndMenuID()
+        Dim b As Browser = OpenDesigner()
+        b.ClickImage("ibOpenDB")
+        Assert.Equal("Connection String must be provided.", Status(b))
+        b.ClickImage("ibSaveDB", "txtConnStr", "Provider=Test")
+        Assert.Equal("MenuID must be provided.", Status(b))
+    End Sub
+
+End Class
