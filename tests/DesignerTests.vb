@@ -36,6 +36,7 @@ Public Class DesignerTests
         Assert.Matches("class=""selected""><b>Menu</b></a></li></ul>", b.Html)
         Assert.Equal("Menu", SelectedTab(b))
         Assert.Contains("name=""mp$ddlMenu_Layout""", b.Html)
+        Assert.Matches("<span id=""lblCopyright"" style=""[^""]*font-size:8pt;", b.Html)
     End Sub
 
     <Fact>

@@ -171,7 +171,7 @@ Public Class MenuDesignerPage
 		lblCopyright.Text = "" & ChrW(169) & " 2005 Example Software Inc. All rights reserved."
         lblCopyright.Visible = True
         lblCopyright.Font.Name = "Verdana"
-        lblCopyright.Font.Size.Point(8)
+        lblCopyright.Font.Size = FontUnit.Point(8)
 		lblCopyright.BackColor = Color.White
 		lblCopyright.ForeColor = Color.SteelBlue
 		lblCopyright.Style.Add("POSITION", "absolute")
