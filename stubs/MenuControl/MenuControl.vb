@@ -99,18 +99,19 @@ Namespace Karamasoft.WebControls
                 AppendAttributes(sb, menuTable.Rows(0), "ID")
             End If
             sb.Append("><Group>")
-            AppendItems(sb, ds, "MenuRoot")
+            AppendItems(sb, ds, ChildRows(ds, "MenuRoot"))
             sb.Append("</Group></Menu>")
             MenuSourceXml = sb.ToString()
         End Sub
 
-        Private Sub AppendItems(ByVal sb As StringBuilder, ByVal ds As DataSet, ByVal parentItemID As String)
-            For Each row As DataRow In ChildRows(ds, parentItemID)
+        Private Sub AppendItems(ByVal sb As StringBuilder, ByVal ds As DataSet, ByVal rows As List(Of DataRow))
+            For Each row As DataRow In rows
                 sb.Append("<Item")
                 AppendAttributes(sb, row, Nothing)
                 sb.Append(">")
                 Dim itemID As String = Convert.ToString(row("ID"))
-                If ChildRows(ds, itemID).Count > 0 Then
+                Dim subRows As List(Of DataRow) = ChildRows(ds, itemID)
+                If subRows.Count > 0 Then
                     sb.Append("<Group")
                     Dim groupTable As DataTable = ds.Tables("UltimateMenuGroup")
                     If Not groupTable Is Nothing AndAlso row.Table.Columns.Contains("GroupID") Then
@@ -119,7 +120,7 @@ Namespace Karamasoft.WebControls
                         Next
                     End If
                     sb.Append(">")
-                    AppendItems(sb, ds, itemID)
+                    AppendItems(sb, ds, subRows)
                     sb.Append("</Group>")
                 End If
                 sb.Append("</Item>")
