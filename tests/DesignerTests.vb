@@ -32,7 +32,7 @@ Public Class DesignerTests
     <Fact>
     Public Sub OpensWithBlankMenuAndMenuTab()
         Dim b As Browser = OpenDesigner()
-        Assert.Equal("<Menu><Group /></Menu>", MenuXml(b))
+        Assert.Equal("<Menu Layout=""Horizontal""><Group /></Menu>", MenuXml(b))
         Assert.Matches("class=""selected""><b>Menu</b></a></li></ul>", b.Html)
         Assert.Equal("Menu", SelectedTab(b))
         Assert.Contains("name=""mp$ddlMenu_Layout""", b.Html)
@@ -42,12 +42,12 @@ Public Class DesignerTests
     <Fact>
     Public Sub AddsAndDeletesItemsButNotTheRoot()
         Dim b As Browser = DesignerWithItems()
-        Assert.Equal("<Menu><Group><Item ID=""Item1"" Caption=""New Item""><Group><Item ID=""Item2"" Caption=""New Item"" /></Group></Item><Item ID=""Item3"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
+        Assert.Equal("<Menu Layout=""Horizontal""><Group><Item ID=""Item1"" Caption=""New Item""><Group><Item ID=""Item2"" Caption=""New Item"" /></Group></Item><Item ID=""Item3"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
         Assert.Equal("Item", SelectedTab(b))
         Assert.Contains("'0.1';h.form.submit();return false;"" class=""selected""", b.Html)
         b.Post("tv", "0.0.0")
         b.ClickImage("ibDelete")
-        Assert.Equal("<Menu><Group><Item ID=""Item1"" Caption=""New Item"" /><Item ID=""Item3"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
+        Assert.Equal("<Menu Layout=""Horizontal""><Group><Item ID=""Item1"" Caption=""New Item"" /><Item ID=""Item3"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
         Assert.Contains("'0.0';h.form.submit();return false;"" class=""selected""", b.Html)
         b.Post("tv", "0")
         b.ClickImage("ibDelete")
@@ -63,7 +63,7 @@ Public Class DesignerTests
         b.ClickImage("ibMoveDown")
         Assert.Equal("Item can't move down.", Status(b))
         b.ClickImage("ibMoveUp")
-        Assert.Equal("<Menu><Group><Item ID=""Item2"" Caption=""New Item"" /><Item ID=""Item1"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
+        Assert.Equal("<Menu Layout=""Horizontal""><Group><Item ID=""Item2"" Caption=""New Item"" /><Item ID=""Item1"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
         b.ClickImage("ibMoveUp")
         Assert.Equal("Item can't move up.", Status(b))
         b.ClickImage("ibMoveRight")
@@ -72,9 +72,9 @@ Public Class DesignerTests
         Assert.Equal("Item can't move left.", Status(b))
         b.ClickImage("ibMoveDown")
         b.ClickImage("ibMoveRight")
-        Assert.Equal("<Menu><Group><Item ID=""Item1"" Caption=""New Item""><Group><Item ID=""Item2"" Caption=""New Item"" /></Group></Item></Group></Menu>", MenuXml(b))
+        Assert.Equal("<Menu Layout=""Horizontal""><Group><Item ID=""Item1"" Caption=""New Item""><Group><Item ID=""Item2"" Caption=""New Item"" /></Group></Item></Group></Menu>", MenuXml(b))
         b.ClickImage("ibMoveLeft")
-        Assert.Equal("<Menu><Group><Item ID=""Item1"" Caption=""New Item"" /><Item ID=""Item2"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
+        Assert.Equal("<Menu Layout=""Horizontal""><Group><Item ID=""Item1"" Caption=""New Item"" /><Item ID=""Item2"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
     End Sub
 
     <Fact>
@@ -108,8 +108,8 @@ Public Class DesignerTests
         b.Post("mp$ddlMenu_ContextMenu", "True")
         Assert.Contains("name=""mp$txtMenu_ContextMenuSourceID""", b.Html)
         b.Post("mp$ddlMenu_Layout", "Vertical")
-        Assert.StartsWith("<Menu ContextMenu=""True"" Layout=""Vertical"">", MenuXml(b))
-        Assert.Contains("<div id=""um"" class=""menu"" ContextMenu=""True"" Layout=""Vertical"">", b.Html)
+        Assert.StartsWith("<Menu Layout=""Vertical"" ContextMenu=""True"">", MenuXml(b))
+        Assert.Contains("<div id=""um"" class=""menu"" Layout=""Vertical"" ContextMenu=""True"">", b.Html)
     End Sub
 
     <Fact>
@@ -127,7 +127,7 @@ Public Class DesignerTests
         Assert.Equal(".menu { color: red }", File.ReadAllText(folder & "/Menu.css"))
 
         b = OpenDesigner("?menuFile=" & HttpUtility.UrlEncode(menuFile))
-        Assert.Equal("<Menu CssFile=""Menu.css""><Group><Item ID=""Item1"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
+        Assert.Equal("<Menu Layout=""Horizontal"" CssFile=""Menu.css""><Group><Item ID=""Item1"" Caption=""New Item"" /></Group></Menu>", MenuXml(b))
         Assert.Contains(">New Item</a>", b.Html)
         Assert.Contains("value=""Menu.css""", b.Html)
         Assert.Contains(".menu { color: red }</textarea>", b.Html)
@@ -164,6 +164,49 @@ Public Class DesignerTests
         Assert.Equal("Connection String must be provided.", Status(b))
         b.ClickImage("ibSaveDB", "txtConnStr", "Provider=Test")
         Assert.Equal("MenuID must be provided.", Status(b))
+    End Sub
+
+    ' A new SQLite database made from the designer's Schema.sql
+    Private Shared Function NewDatabase() As String
+        Dim db As String = "/tmp/menus-" & Guid.NewGuid().ToString("N") & ".db"
+        Dim schema As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../002_MenuDesigner/src/Schema.sql")
+        Process.Start("sqlite3", db & " "".read " & schema & """").WaitForExit()
+        Return db
+    End Function
+
+    <Fact>
+    Public Sub SavesMenuToDatabaseAndOpensItAgain()
+        Dim db As String = NewDatabase()
+        Dim b As Browser = DesignerWithItems()
+        b.Post("tv", "0.0.0")
+        b.Post("mp$txtItem_Caption", "Tom & <Jerry>")
+        b.Post("tv", "0.0")
+        b.Post("mp$ddlGroup_Filter", "Shadow")
+        Dim saved As String = MenuXml(b)
+        b.ClickImage("ibSaveDB", "txtConnStr", "Data Source=" & db, "txtMenuID", "m1")
+        b.ClickImage("ibSaveDB")
+        Assert.Equal("", Status(b))
+        b.ClickImage("ibNewMenu")
+        Assert.Equal("<Menu Layout=""Horizontal""><Group /></Menu>", MenuXml(b))
+        b.ClickImage("ibOpenDB")
+        Assert.Equal(saved, MenuXml(b))
+        Assert.Contains("Tom &amp; &lt;Jerry&gt;", b.Html)
+
+        b = OpenDesigner("?dbConnStr=" & HttpUtility.UrlEncode("Data Source=" & db) & "&dbMenuID=m1")
+        Assert.Equal(saved, MenuXml(b))
+        File.Delete(db)
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseWithoutTablesShowsTheError()
+        Dim db As String = "/tmp/menus-" & Guid.NewGuid().ToString("N") & ".db"
+        Dim b As Browser = OpenDesigner()
+        b.ClickImage("ibSaveDB", "txtConnStr", "Data Source=" & db, "txtMenuID", "m1")
+        Assert.Contains("no such table", Status(b))
+        b.ClickImage("ibOpenDB")
+        Assert.Contains("no such table", Status(b))
+        Assert.Contains("name=""txtXml""", OpenDesigner().Html)
+        File.Delete(db)
     End Sub
 
 End Class

@@ -16,14 +16,14 @@ Public Class MenuDesignerCoreTests
         Assert.Equal("MatchPathAndQuery", menu.GetMenuProperty("PathFindingMethod"))
         Assert.Equal("", menu.GetMenuProperty("CssFile"))
         menu.AddNewItem(ROOT, "Item1", "File")
-        Assert.Equal("<Menu><Group><Item ID=""Item1"" Caption=""File"" /></Group></Menu>", menu.GetMenu())
+        Assert.Equal("<Menu Layout=""Horizontal""><Group><Item ID=""Item1"" Caption=""File"" /></Group></Menu>", menu.GetMenu())
         Assert.Equal("Text", menu.GetItemProperty("Item1", "Type"))
         Assert.Equal("True", menu.GetItemProperty("Item1", "Visible"))
         ' an item with no sub-group reads group defaults, and ignores group sets
         Assert.Equal("Vertical", menu.GetGroupProperty("Item1", "Layout"))
         Assert.Equal("Out", menu.GetGroupProperty("Item1", "Transition_Iris_Motion"))
         menu.SetGroupProperty("Item1", "Layout", "Horizontal")
-        Assert.Equal("<Menu><Group><Item ID=""Item1"" Caption=""File"" /></Group></Menu>", menu.GetMenu())
+        Assert.Equal("<Menu Layout=""Horizontal""><Group><Item ID=""Item1"" Caption=""File"" /></Group></Menu>", menu.GetMenu())
     End Sub
 
     <Fact>

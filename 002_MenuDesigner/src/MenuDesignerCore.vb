@@ -23,7 +23,7 @@ Public Class MenuDesignerCore
     Private doc As New XmlDocument
 
     Public Sub LoadBlank()
-        doc.LoadXml("<Menu><Group /></Menu>")
+        doc.LoadXml("<Menu Layout=""Horizontal""><Group /></Menu>")
     End Sub
 
     Public Sub Load(ByVal file As String)

@@ -1260,7 +1260,7 @@ Public Class MenuDesignerPage
             If itemNode.HasChildNodes Then
                 groupIdStr = SaveGroupToDB(itemNode.FirstChild, menuIdStr, connString)
                 SaveItemToDB(itemNode, groupIdStr, menuIdStr, parentItemIdStr, CStr(sortOrder), connString)
-                SaveItemsToDB(itemNode.FirstChild, menuIdStr, itemNode.Attributes.Item("ID").Value, connString)
+                SaveItemsToDB(itemNode.FirstChild, menuIdStr, itemNode.Attributes("ID").Value, connString)
             Else
                 SaveItemToDB(itemNode, "", menuIdStr, parentItemIdStr, CStr(sortOrder), connString)
             End If

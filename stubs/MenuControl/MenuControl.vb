@@ -101,18 +101,19 @@ Namespace Karamasoft.WebControls
             sb.Append("><Group>")
             AppendItems(sb, ds, ChildRows(ds, "MenuRoot"))
             sb.Append("</Group></Menu>")
-            MenuSourceXml = sb.ToString()
+            MenuSourceXml = sb.ToString().Replace("<Group></Group>", "<Group />")
         End Sub
 
         Private Sub AppendItems(ByVal sb As StringBuilder, ByVal ds As DataSet, ByVal rows As List(Of DataRow))
             For Each row As DataRow In rows
                 sb.Append("<Item")
                 AppendAttributes(sb, row, Nothing)
-                sb.Append(">")
                 Dim itemID As String = Convert.ToString(row("ID"))
                 Dim subRows As List(Of DataRow) = ChildRows(ds, itemID)
-                If subRows.Count > 0 Then
-                    sb.Append("<Group")
+                If subRows.Count = 0 Then
+                    sb.Append(" />")
+                Else
+                    sb.Append("><Group")
                     Dim groupTable As DataTable = ds.Tables("UltimateMenuGroup")
                     If Not groupTable Is Nothing AndAlso row.Table.Columns.Contains("GroupID") Then
                         For Each groupRow As DataRow In groupTable.Rows
@@ -121,9 +122,8 @@ Namespace Karamasoft.WebControls
                     End If
                     sb.Append(">")
                     AppendItems(sb, ds, subRows)
-                    sb.Append("</Group>")
+                    sb.Append("</Group></Item>")
                 End If
-                sb.Append("</Item>")
             Next
         End Sub
 
