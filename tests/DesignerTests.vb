@@ -37,6 +37,8 @@ Public Class DesignerTests
         Assert.Equal("Menu", SelectedTab(b))
         Assert.Contains("name=""mp$ddlMenu_Layout""", b.Html)
         Assert.Matches("<span id=""lblCopyright"" style=""[^""]*font-size:8pt;", b.Html)
+        Assert.Contains("<meta charset=""utf-8"" />", b.Html)
+        Assert.Matches("<input type=""image"" name=""ibNewMenu""[^>]* title=""New Menu""", b.Html)
     End Sub
 
     <Fact>

@@ -79,7 +79,7 @@ Public Class SamplesTests
             Assert.Contains("<tr id=""rowContent"" bgcolor=""" & pick(2) & """>", b.Html)
             Assert.Contains("<img src=""BestBuy_Bottom" & pick(1) & ".gif"" id=""imgBottom""", b.Html)
             Assert.Single(Regex.Matches(b.Html, "_Over\.gif"))
-            Assert.Contains("<img src=""BestBuy_" & pick(1) & "_Over.gif"" alt=""" & pick(0) & """", b.Html)
+            Assert.Contains("<img src=""BestBuy_" & pick(1) & "_Over.gif"" alt=""" & pick(0) & """ />" & pick(0) & "</a>", b.Html)
             For Each image As Match In Regex.Matches(b.Html, "src=""(\w+\.gif)""")
                 Call New Browser().Open("/" & image.Groups(1).Value)
             Next

@@ -2,7 +2,8 @@
 <%@ Register TagPrefix="um" Namespace="Karamasoft.WebControls" Assembly="MenuControl" %>
 <%@ Register TagPrefix="iewc" Namespace="Microsoft.Web.UI.WebControls" Assembly="WebUIControls" %>
 <html>
-<head><title>Menu Designer</title></head>
+<head><meta charset="utf-8" /><title>Menu Designer</title>
+<style type="text/css">input[type=image] { width: 24px; height: 24px; border: 1px solid #808080; }</style></head>
 <body>
 <form id="Form1" runat="server">
 <div>
@@ -11,16 +12,16 @@
 <asp:Label id="lblMenuModified" runat="server" Text="(modified)" Visible="False" />
 </div>
 <div>
-<asp:ImageButton id="ibNewMenu" runat="server" ImageUrl="Images/blank.gif" AlternateText="New Menu" />
-<asp:ImageButton id="ibOpenMenu" runat="server" ImageUrl="Images/blank.gif" AlternateText="Open Menu" />
-<asp:ImageButton id="ibSaveMenu" runat="server" ImageUrl="Images/blank.gif" AlternateText="Save Menu" />
+<asp:ImageButton id="ibNewMenu" runat="server" ImageUrl="Images/blank.gif" AlternateText="New Menu" ToolTip="New Menu" />
+<asp:ImageButton id="ibOpenMenu" runat="server" ImageUrl="Images/blank.gif" AlternateText="Open Menu" ToolTip="Open Menu" />
+<asp:ImageButton id="ibSaveMenu" runat="server" ImageUrl="Images/blank.gif" AlternateText="Save Menu" ToolTip="Save Menu" />
 <asp:Image id="imgLblLeft1" runat="server" ImageUrl="Images/blank.gif" />
 <asp:Label id="lblMenuSource" runat="server" Text="Menu Source XML File" />
 <input type="text" id="BrowseText" runat="server" size="60" />
 </div>
 <div>
-<asp:ImageButton id="ibOpenDB" runat="server" ImageUrl="Images/blank.gif" AlternateText="Open DB" />
-<asp:ImageButton id="ibSaveDB" runat="server" ImageUrl="Images/blank.gif" AlternateText="Save DB" />
+<asp:ImageButton id="ibOpenDB" runat="server" ImageUrl="Images/blank.gif" AlternateText="Open DB" ToolTip="Open DB" />
+<asp:ImageButton id="ibSaveDB" runat="server" ImageUrl="Images/blank.gif" AlternateText="Save DB" ToolTip="Save DB" />
 <asp:Image id="imgLblLeft2" runat="server" ImageUrl="Images/blank.gif" />
 <asp:Label id="lblConnStr" runat="server" Text="Connection String" />
 <asp:TextBox id="txtConnStr" runat="server" Columns="50" />
@@ -31,12 +32,12 @@ MenuID <asp:TextBox id="txtMenuID" runat="server" Columns="10" />
 <asp:Image id="imgLblLeft3" runat="server" ImageUrl="Images/blank.gif" />
 <asp:Label id="lblMenuTree" runat="server" Text="Menu Tree" />
 <div>
-<asp:ImageButton id="ibAddItem" runat="server" ImageUrl="Images/blank.gif" AlternateText="Add Item" />
-<asp:ImageButton id="ibDelete" runat="server" ImageUrl="Images/blank.gif" AlternateText="Delete" />
-<asp:ImageButton id="ibMoveUp" runat="server" ImageUrl="Images/blank.gif" AlternateText="Move Up" />
-<asp:ImageButton id="ibMoveDown" runat="server" ImageUrl="Images/blank.gif" AlternateText="Move Down" />
-<asp:ImageButton id="ibMoveLeft" runat="server" ImageUrl="Images/blank.gif" AlternateText="Move Left" />
-<asp:ImageButton id="ibMoveRight" runat="server" ImageUrl="Images/blank.gif" AlternateText="Move Right" />
+<asp:ImageButton id="ibAddItem" runat="server" ImageUrl="Images/blank.gif" AlternateText="Add Item" ToolTip="Add Item" />
+<asp:ImageButton id="ibDelete" runat="server" ImageUrl="Images/blank.gif" AlternateText="Delete" ToolTip="Delete" />
+<asp:ImageButton id="ibMoveUp" runat="server" ImageUrl="Images/blank.gif" AlternateText="Move Up" ToolTip="Move Up" />
+<asp:ImageButton id="ibMoveDown" runat="server" ImageUrl="Images/blank.gif" AlternateText="Move Down" ToolTip="Move Down" />
+<asp:ImageButton id="ibMoveLeft" runat="server" ImageUrl="Images/blank.gif" AlternateText="Move Left" ToolTip="Move Left" />
+<asp:ImageButton id="ibMoveRight" runat="server" ImageUrl="Images/blank.gif" AlternateText="Move Right" ToolTip="Move Right" />
 </div>
 <iewc:TreeView id="tv" runat="server"><iewc:TreeNode Text="Menu" /></iewc:TreeView>
 </td><td valign="top">
@@ -254,7 +255,7 @@ MenuID <asp:TextBox id="txtMenuID" runat="server" Columns="10" />
 <div>
 <asp:Image id="imgLblLeft6" runat="server" ImageUrl="Images/blank.gif" />
 <asp:Label id="lblMenuCss" runat="server" Text="Menu CSS" />
-<asp:ImageButton id="ibRefreshMenu" runat="server" ImageUrl="Images/blank.gif" AlternateText="Refresh Menu" /><br />
+<asp:ImageButton id="ibRefreshMenu" runat="server" ImageUrl="Images/blank.gif" AlternateText="Refresh Menu" ToolTip="Refresh Menu" /><br />
 <asp:TextBox id="txtMenuCss" runat="server" TextMode="MultiLine" Rows="6" Columns="80" />
 </div>
 <div>Menu XML<br /><asp:TextBox id="txtXml" runat="server" TextMode="MultiLine" Rows="10" Columns="80" /></div>

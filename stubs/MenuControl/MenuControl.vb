@@ -240,7 +240,7 @@ Namespace Karamasoft.WebControls
                     If Not ctl Is Nothing Then ctl.RenderControl(writer)
                     Return
                 Case "Image"
-                    caption = "<img src=""" & HttpUtility.HtmlAttributeEncode(item.GetAttribute("ImagePath")) & """ alt=""" & caption & """ />"
+                    caption = "<img src=""" & HttpUtility.HtmlAttributeEncode(item.GetAttribute("ImagePath")) & """ alt=""" & caption & """ />" & caption
             End Select
             If item.GetAttribute("Enabled") = "False" Then
                 writer.Write(caption)
