@@ -168,11 +168,13 @@ Public Class DesignerTests
         Assert.Equal("MenuID must be provided.", Status(b))
     End Sub
 
-    ' A new SQLite database made from the designer's Schema.sql
-    Private Shared Function NewDatabase() As String
+    ' The path of a new SQLite database, made from the designer's Schema.sql unless withTables is False
+    Private Shared Function NewDatabase(Optional ByVal withTables As Boolean = True) As String
         Dim db As String = "/tmp/menus-" & Guid.NewGuid().ToString("N") & ".db"
-        Dim schema As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../002_MenuDesigner/src/Schema.sql")
-        Process.Start("sqlite3", db & " "".read " & schema & """").WaitForExit()
+        If withTables Then
+            Dim schema As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../002_MenuDesigner/src/Schema.sql")
+            Process.Start("sqlite3", db & " "".read " & schema & """").WaitForExit()
+        End If
         Return db
     End Function
 
@@ -201,7 +203,7 @@ Public Class DesignerTests
 
     <Fact>
     Public Sub DatabaseWithoutTablesShowsTheError()
-        Dim db As String = "/tmp/menus-" & Guid.NewGuid().ToString("N") & ".db"
+        Dim db As String = NewDatabase(False)
         Dim b As Browser = OpenDesigner()
         b.ClickImage("ibSaveDB", "txtConnStr", "Data Source=" & db, "txtMenuID", "m1")
         Assert.Contains("no such table", Status(b))
