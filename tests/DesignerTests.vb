@@ -116,7 +116,7 @@ Public Class DesignerTests
 
     <Fact>
     Public Sub SavesMenuWithCssAndOpensItAgain()
-        Dim folder As String = "/tmp/menus-" & Guid.NewGuid().ToString("N")
+        Dim folder As String = "/tmp/menus/" & Guid.NewGuid().ToString("N")
         Directory.CreateDirectory(folder)
         Dim menuFile As String = folder.Replace("/", "\") & "\Menu.xml"
         Dim b As Browser = OpenDesigner()
@@ -140,6 +140,37 @@ Public Class DesignerTests
         b.ClickImage("ibOpenMenu", "BrowseText", folder & "\Missing.xml")
         Assert.Equal("Menu XML file not found.", Status(b))
         Directory.Delete(folder, True)
+    End Sub
+
+    ' The designer reads and writes menu and CSS files only inside its MenuFolder (Web.config: \tmp\menus)
+    <Fact>
+    Public Sub KeepsMenuAndCssFilesInsideTheMenuFolder()
+        Dim outside As String = "/tmp/menus-" & Guid.NewGuid().ToString("N")
+        Dim inside As String = "/tmp/menus/" & Guid.NewGuid().ToString("N")
+        Directory.CreateDirectory(outside)
+        Directory.CreateDirectory(inside)
+        Dim outsideMenu As String = outside.Replace("/", "\") & "\Menu.xml"
+        Dim b As Browser = OpenDesigner()
+        b.Post("mp$txtMenu_CssFile", "Menu.css")
+        b.ClickImage("ibSaveMenu", "BrowseText", outsideMenu, "txtMenuCss", ".menu { color: red }")
+        Assert.Contains("Menu XML file cannot be saved.", Status(b))
+        NewDatabase()
+        b.ClickImage("ibSaveDB", "txtConnStr", MenuDatabase, "txtMenuID", "m1")
+        Assert.Contains("Menu CSS file cannot be saved.", Status(b))
+        Assert.Empty(Directory.GetFiles(outside))
+
+        File.WriteAllText(outside & "/Menu.xml", "<Menu Layout=""Vertical"" CssFile=""Menu.css""><Group /></Menu>")
+        File.WriteAllText(outside & "/Menu.css", ".outside { }")
+        File.WriteAllText(inside & "/Menu.xml", "<Menu Layout=""Vertical"" CssFile=""Menu.css""><Group /></Menu>")
+        b = OpenDesigner("?menuFile=" & HttpUtility.UrlEncode(outsideMenu))
+        Assert.Equal("<Menu Layout=""Horizontal""><Group /></Menu>", MenuXml(b))
+        b.ClickImage("ibOpenMenu", "BrowseText", outsideMenu)
+        Assert.Equal("Menu XML file not found.", Status(b))
+        b.ClickImage("ibOpenMenu", "BrowseText", inside & "/Menu.xml")
+        Assert.StartsWith("<Menu Layout=""Vertical""", MenuXml(b))
+        Assert.DoesNotContain(".outside", b.Html)
+        Directory.Delete(outside, True)
+        Directory.Delete(inside, True)
     End Sub
 
     <Fact>
@@ -166,11 +197,21 @@ Public Class DesignerTests
         Assert.Equal("Connection String must be provided.", Status(b))
         b.ClickImage("ibSaveDB", "txtConnStr", "Provider=Test")
         Assert.Equal("MenuID must be provided.", Status(b))
+        Dim unlisted As String = "/tmp/menus-" & Guid.NewGuid().ToString("N") & ".db"
+        b.ClickImage("ibSaveDB", "txtConnStr", "Data Source=" & unlisted, "txtMenuID", "m1")
+        Assert.Equal("Connection String is not listed in Web.config.", Status(b))
+        b.ClickImage("ibOpenDB")
+        Assert.Equal("Connection String is not listed in Web.config.", Status(b))
+        Assert.False(File.Exists(unlisted))
     End Sub
 
-    ' The path of a new SQLite database, made from the designer's Schema.sql unless withTables is False
+    ' The connection string that the designer's Web.config lists
+    Private Const MenuDatabase As String = "Data Source=/tmp/menus.db"
+
+    ' Makes the listed database anew, from the designer's Schema.sql unless withTables is False
     Private Shared Function NewDatabase(Optional ByVal withTables As Boolean = True) As String
-        Dim db As String = "/tmp/menus-" & Guid.NewGuid().ToString("N") & ".db"
+        Dim db As String = "/tmp/menus.db"
+        File.Delete(db)
         If withTables Then
             Dim schema As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../002_MenuDesigner/src/Schema.sql")
             Process.Start("sqlite3", db & " "".read " & schema & """").WaitForExit()
@@ -187,7 +228,7 @@ Public Class DesignerTests
         b.Post("tv", "0.0")
         b.Post("mp$ddlGroup_Filter", "Shadow")
         Dim saved As String = MenuXml(b)
-        b.ClickImage("ibSaveDB", "txtConnStr", "Data Source=" & db, "txtMenuID", "m1")
+        b.ClickImage("ibSaveDB", "txtConnStr", MenuDatabase, "txtMenuID", "m1")
         b.ClickImage("ibSaveDB")
         Assert.Equal("", Status(b))
         b.ClickImage("ibNewMenu")
@@ -196,7 +237,21 @@ Public Class DesignerTests
         Assert.Equal(saved, MenuXml(b))
         Assert.Contains("Tom &amp; &lt;Jerry&gt;", b.Html)
 
-        b = OpenDesigner("?dbConnStr=" & HttpUtility.UrlEncode("Data Source=" & db) & "&dbMenuID=m1")
+        b = OpenDesigner("?dbConnStr=" & HttpUtility.UrlEncode(MenuDatabase) & "&dbMenuID=m1")
+        Assert.Equal(saved, MenuXml(b))
+        File.Delete(db)
+    End Sub
+
+    <Fact>
+    Public Sub FailedSaveToDatabaseKeepsTheStoredMenu()
+        Dim db As String = NewDatabase()
+        Dim b As Browser = OpenDesigner()
+        b.ClickImage("ibAddItem")
+        Dim saved As String = MenuXml(b)
+        b.ClickImage("ibSaveDB", "txtConnStr", MenuDatabase, "txtMenuID", "m1")
+        b.ClickImage("ibSaveDB", "txtXml", saved.Replace(" />", " Extra=""x"" />"))
+        Assert.Contains("no column named Extra", Status(b))
+        b.ClickImage("ibOpenDB")
         Assert.Equal(saved, MenuXml(b))
         File.Delete(db)
     End Sub
@@ -205,7 +260,7 @@ Public Class DesignerTests
     Public Sub DatabaseWithoutTablesShowsTheError()
         Dim db As String = NewDatabase(False)
         Dim b As Browser = OpenDesigner()
-        b.ClickImage("ibSaveDB", "txtConnStr", "Data Source=" & db, "txtMenuID", "m1")
+        b.ClickImage("ibSaveDB", "txtConnStr", MenuDatabase, "txtMenuID", "m1")
         Assert.Contains("no such table", Status(b))
         b.ClickImage("ibOpenDB")
         Assert.Contains("no such table", Status(b))

@@ -66,8 +66,8 @@ Public Class SamplesTests
         Assert.Contains(">Math is checked.<", b.Post("__EVENTTARGET", "umSC$cbMath", "umSC$cbMath", "on"))
         Assert.Contains(">Math is unchecked.<", b.Post("__EVENTTARGET", "umSC$cbMath", "umSC$cbMath", Nothing))
         Assert.Contains(">Art is checked.<", b.Post("__EVENTTARGET", "umSC$cbOptional", "umSC$cbOptional", "on"))
-        Assert.Contains(">Optional is set to Drawing.<", b.Post("__EVENTTARGET", "umSC$txtOptional", "umSC$txtOptional", "Drawing"))
-        Assert.Contains(">Drawing is unchecked.<", b.Post("__EVENTTARGET", "umSC$cbOptional", "umSC$cbOptional", Nothing))
+        Assert.Contains(">Optional is set to Pen &amp; Ink.<", b.Post("__EVENTTARGET", "umSC$txtOptional", "umSC$txtOptional", "Pen & Ink"))
+        Assert.Contains(">Pen &amp; Ink is unchecked.<", b.Post("__EVENTTARGET", "umSC$cbOptional", "umSC$cbOptional", Nothing))
     End Sub
 
     <Fact>

@@ -50,7 +50,7 @@ Public Class ServerControl
 			' txtOptional must sit inside umSC; FindControl returns Nothing if it is not found
 			' there.
 			coursetextbox = CType(umSC.FindControl("txtOptional"), WebControls.TextBox)
-			lblSelection.Text = coursetextbox.Text & " is" & sCheckedText
+			lblSelection.Text = Server.HtmlEncode(coursetextbox.Text) & " is" & sCheckedText
 		Else
 			lblSelection.Text = (CType(sender, WebControls.CheckBox)).Text & " is" & sCheckedText
 		End If
@@ -61,7 +61,7 @@ Public Class ServerControl
 	''' Also wired by name; sender must be a TextBox. Empty text gives "Optional is set to ."
 	''' </summary>
 	Public Sub GetOptionalCourse(ByVal sender As Object, ByVal e As System.EventArgs)
-		lblSelection.Text = "Optional is set to " & (CType(sender, WebControls.TextBox)).Text & "."
+		lblSelection.Text = "Optional is set to " & Server.HtmlEncode((CType(sender, WebControls.TextBox)).Text) & "."
 	End Sub
 	
 End Class

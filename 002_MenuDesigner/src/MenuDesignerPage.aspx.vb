@@ -91,7 +91,7 @@ Public Class MenuDesignerPage
                     If Not Request.Item("dbMenuID") Is Nothing Then
                         txtMenuID.Text = Request.Item("dbMenuID")
                     End If
-                    If BrowseText.Value <> "" AndAlso File.Exists(BrowseText.Value) Then
+                    If BrowseText.Value <> "" AndAlso File.Exists(BrowseText.Value) AndAlso InMenuFolder(BrowseText.Value) Then
                         LoadMenuFromFile()
                     ElseIf txtConnStr.Text <> "" And txtMenuID.Text <> "" Then
                         LoadMenuFromDatabase()
@@ -468,7 +468,7 @@ Public Class MenuDesignerPage
             Else
                 cssFile = MapPath(cssFile)
             End If
-            If File.Exists(cssFile) Then
+            If File.Exists(cssFile) AndAlso InMenuFolder(cssFile) Then
                 Dim sr As StreamReader = New StreamReader(cssFile)
                 Dim cssText As String = sr.ReadToEnd()
                 sr.Close()
@@ -1116,7 +1116,7 @@ Public Class MenuDesignerPage
         If menuFile = "" Then
             lblStatus.Text = "Enter filename (e.g. C:\Menu.xml) in the 'Menu Source XML File' textbox."
         Else
-            If File.Exists(menuFile) Then
+            If File.Exists(menuFile) AndAlso InMenuFolder(menuFile) Then
                 Try
                     menu.Load(menuFile)
                     txtMenuCss.Text = ""
@@ -1145,6 +1145,7 @@ Public Class MenuDesignerPage
             lblStatus.Text = "Enter filename (e.g. C:\Menu.xml) in the 'Menu Source XML File' textbox."
         Else
             Try
+                If Not InMenuFolder(menuFile) Then Throw New UnauthorizedAccessException
                 ChangeCssFile(menuFile)
                 menu.Save(menuFile)
                 SaveCssFile()
@@ -1180,6 +1181,7 @@ Public Class MenuDesignerPage
             menuIdStr = txtMenuID.Text
             If menuIdStr <> "" Then
                 Try
+                    If Not ConnStrListed(connStr) Then Throw New UnauthorizedAccessException("Connection String is not listed in Web.config.")
                     Dim adptMenu, adptGrp, adptItm As OleDb.OleDbDataAdapter
                     adptMenu = New OleDb.OleDbDataAdapter("SELECT * FROM UltimateMenu WHERE (ID = ?)", connStr)
                     adptMenu.SelectCommand.Parameters.AddWithValue("@ID", menuIdStr)
@@ -1225,6 +1227,7 @@ Public Class MenuDesignerPage
             menuIdStr = txtMenuID.Text
             If menuIdStr <> "" Then
                 Try
+                    If Not ConnStrListed(connStr) Then Throw New UnauthorizedAccessException("Connection String is not listed in Web.config.")
                     Dim xmlDoc As New XmlDocument
                     Dim menuNode As XmlNode
                     Dim groupNode As XmlNode
@@ -1232,12 +1235,16 @@ Public Class MenuDesignerPage
                     xmlDoc.LoadXml(menu.GetMenu())
                     menuNode = xmlDoc.DocumentElement
                     If Not menuNode Is Nothing Then
-                        DeleteMenuFromDB(menuIdStr, connStr)
-                        SaveMenuToDB(menuNode, menuIdStr, connStr)
-                        groupNode = menuNode.FirstChild
-                        If Not groupNode Is Nothing Then
-                            SaveItemsToDB(groupNode, menuIdStr, "MenuRoot", connStr)
-                        End If
+                        ' one transaction: a failed insert leaves the stored menu as it was
+                        Using scope As New Transactions.TransactionScope
+                            DeleteMenuFromDB(menuIdStr, connStr)
+                            SaveMenuToDB(menuNode, menuIdStr, connStr)
+                            groupNode = menuNode.FirstChild
+                            If Not groupNode Is Nothing Then
+                                SaveItemsToDB(groupNode, menuIdStr, "MenuRoot", connStr)
+                            End If
+                            scope.Complete()
+                        End Using
                     End If
                     SaveCssFile()
                     lblMenuModified.Visible = False
@@ -1278,10 +1285,13 @@ Public Class MenuDesignerPage
         cmdItm = New OleDbCommand("DELETE FROM UltimateMenuItem WHERE (MenuID = ?)", cnnMenu)
         cmdItm.Parameters.AddWithValue("@MenuID", menuIdStr)
         cnnMenu.Open()
-        cmdMenu.ExecuteNonQuery()
-        cmdGrp.ExecuteNonQuery()
-        cmdItm.ExecuteNonQuery()
-        cnnMenu.Close()
+        Try
+            cmdMenu.ExecuteNonQuery()
+            cmdGrp.ExecuteNonQuery()
+            cmdItm.ExecuteNonQuery()
+        Finally
+            cnnMenu.Close()
+        End Try
     End Sub
 
     Private Sub SaveMenuToDB(ByRef menuNode As XmlNode, ByVal menuIdStr As String, ByVal connString As String)
@@ -1300,8 +1310,11 @@ Public Class MenuDesignerPage
         Dim cmdMenu As OleDbCommand
         cmdMenu = New OleDbCommand("INSERT INTO UltimateMenu (" & fieldStr & ") values (" & valueStr & ")", cnnMenu)
         cnnMenu.Open()
-        cmdMenu.ExecuteNonQuery()
-        cnnMenu.Close()
+        Try
+            cmdMenu.ExecuteNonQuery()
+        Finally
+            cnnMenu.Close()
+        End Try
     End Sub
 
     Private Function SaveGroupToDB(ByRef groupNode As XmlNode, ByVal menuIdStr As String, ByVal connString As String) As String
@@ -1326,8 +1339,11 @@ Public Class MenuDesignerPage
             Dim cmdGrp As OleDbCommand
             cmdGrp = New OleDbCommand("INSERT INTO UltimateMenuGroup (" & fieldStr & ") values (" & valueStr & ")", cnnGrp)
             cnnGrp.Open()
-            cmdGrp.ExecuteNonQuery()
-            cnnGrp.Close()
+            Try
+                cmdGrp.ExecuteNonQuery()
+            Finally
+                cnnGrp.Close()
+            End Try
         End If
         Return groupIdStr
     End Function
@@ -1356,9 +1372,28 @@ Public Class MenuDesignerPage
         Dim cmdItm As OleDbCommand
         cmdItm = New OleDbCommand("INSERT INTO UltimateMenuItem (" & fieldStr & ") values (" & valueStr & ")", cnnItm)
         cnnItm.Open()
-        cmdItm.ExecuteNonQuery()
-        cnnItm.Close()
+        Try
+            cmdItm.ExecuteNonQuery()
+        Finally
+            cnnItm.Close()
+        End Try
     End Sub
+
+    ' True when the file lies inside the folder that the MenuFolder setting names
+    Private Function InMenuFolder(ByVal fileName As String) As Boolean
+        Dim folder As String = Path.GetFullPath(ConfigurationManager.AppSettings.Item("MenuFolder")).TrimEnd(Path.DirectorySeparatorChar)
+        Return Path.GetFullPath(fileName).StartsWith(folder & Path.DirectorySeparatorChar)
+    End Function
+
+    ' True when the connectionStrings section of Web.config lists the connection string
+    Private Function ConnStrListed(ByVal connStr As String) As Boolean
+        For Each listed As ConnectionStringSettings In ConfigurationManager.ConnectionStrings
+            If listed.ConnectionString = connStr Then
+                Return True
+            End If
+        Next
+        Return False
+    End Function
 
     Private Function ConvertXML(ByVal oldStr As String) As String
         Dim newStr As String
@@ -1382,6 +1417,7 @@ Public Class MenuDesignerPage
             Try
                 Dim sw As StreamWriter
                 If File.Exists(MapPath(cssFile)) Then
+                    If Not InMenuFolder(MapPath(cssFile)) Then Throw New UnauthorizedAccessException
                     sw = New StreamWriter(MapPath(cssFile))
                     sw.Write(txtMenuCss.Text)
                     sw.Close()
@@ -1399,6 +1435,7 @@ Public Class MenuDesignerPage
                         End If
 
                         cssFile = menuFile.Substring(0, ind + 1) & cssFile
+                        If Not InMenuFolder(cssFile) Then Throw New UnauthorizedAccessException
                         sw = New StreamWriter(cssFile)
                         sw.Write(txtMenuCss.Text)
                         sw.Close()

@@ -4,19 +4,47 @@
 ' source, where it takes precedence over System.Data's OleDb types.
 Namespace Global.System.Data.OleDb
 
+    ' Inside an ambient transaction (TransactionScope) the connections to one database share one SQLite
+    ' connection, which enlists in that transaction when it opens and ends with it: their work commits or
+    ' rolls back together, as OLE DB connections that enlist in it do.
     Public Class OleDbConnection
         Friend ReadOnly Connection As Mono.Data.Sqlite.SqliteConnection
+        Private Shared ReadOnly enlisted As New Dictionary(Of String, Mono.Data.Sqlite.SqliteConnection)
+        Private ReadOnly inTransaction As Boolean
 
         Public Sub New(ByVal connectionString As String)
-            Connection = New Mono.Data.Sqlite.SqliteConnection(connectionString)
+            Dim scope As Transactions.Transaction = Transactions.Transaction.Current
+            If scope Is Nothing Then
+                Connection = New Mono.Data.Sqlite.SqliteConnection(connectionString)
+                Return
+            End If
+            inTransaction = True
+            Dim key As String = scope.TransactionInformation.LocalIdentifier & vbLf & connectionString
+            SyncLock enlisted
+                If Not enlisted.TryGetValue(key, Connection) Then
+                    Dim opened As New Mono.Data.Sqlite.SqliteConnection(connectionString)
+                    enlisted.Add(key, opened)
+                    AddHandler scope.TransactionCompleted, Sub(sender, e)
+                                                               SyncLock enlisted
+                                                                   enlisted.Remove(key)
+                                                               End SyncLock
+                                                               opened.Dispose()
+                                                           End Sub
+                    Connection = opened
+                End If
+            End SyncLock
         End Sub
 
         Public Sub Open()
-            Connection.Open()
+            If Connection.State <> ConnectionState.Open Then
+                Connection.Open()
+            End If
         End Sub
 
         Public Sub Close()
-            Connection.Close()
+            If Not inTransaction Then
+                Connection.Close()
+            End If
         End Sub
     End Class
 
