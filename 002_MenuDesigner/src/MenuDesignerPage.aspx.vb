@@ -1382,7 +1382,7 @@ Public Class MenuDesignerPage
     ' True when the file lies inside the folder that the MenuFolder setting names
     Private Function InMenuFolder(ByVal fileName As String) As Boolean
         Dim folder As String = Path.GetFullPath(ConfigurationManager.AppSettings.Item("MenuFolder")).TrimEnd(Path.DirectorySeparatorChar)
-        Return Path.GetFullPath(fileName).StartsWith(folder & Path.DirectorySeparatorChar)
+        Return Path.GetFullPath(fileName).StartsWith(folder & Path.DirectorySeparatorChar, StringComparison.Ordinal)
     End Function
 
     ' True when the connectionStrings section of Web.config lists the connection string
