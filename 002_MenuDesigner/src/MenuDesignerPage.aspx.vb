@@ -142,14 +142,14 @@ Public Class MenuDesignerPage
         End If
     End Function
 
-    Private Function GetRegistryValue(ByVal sKey As String, ByVal sStr As String) As String
+    Private Function GetRegistryValue(ByVal sKey As String, ByVal sValueName As String) As String
         Dim sVal As String
         Dim oReg As RegistryKey
 
         Try
             oReg = Registry.LocalMachine
             oReg = oReg.OpenSubKey(sKey)
-            sVal = CStr(oReg.GetValue(sStr, STRING_NOT_FOUND_IN_REGISTRY))
+            sVal = CStr(oReg.GetValue(sValueName, STRING_NOT_FOUND_IN_REGISTRY))
         Catch oEx As Exception
             sVal = STRING_NOT_FOUND_IN_REGISTRY
         Finally
@@ -168,7 +168,7 @@ Public Class MenuDesignerPage
 
     Private Sub InitializeControls()
         Page.ID = "UltimateMenuDesigner"
-		lblCopyright.Text = "" & ChrW(169) & " 2005 Example Software Inc. All rights reserved."
+		lblCopyright.Text = ChrW(169) & " 2005 Example Software Inc. All rights reserved."
         lblCopyright.Visible = True
         lblCopyright.Font.Name = "Verdana"
         lblCopyright.Font.Size = FontUnit.Point(8)
@@ -1075,18 +1075,18 @@ Public Class MenuDesignerPage
     End Sub
 
     Public Sub ddlItemType_OnSelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim controlID, itemCaption As String
+        Dim controlID, itemType As String
         controlID = CType(sender, DropDownList).ID
-        itemCaption = CType(sender, DropDownList).SelectedItem.Text
+        itemType = CType(sender, DropDownList).SelectedItem.Text
         Dim nbOfSub As Integer = tv.GetNodeFromIndex(tv.SelectedNodeIndex).Nodes.Count
-        If itemCaption = "ServerControl" And nbOfSub > 0 Then
+        If itemType = "ServerControl" And nbOfSub > 0 Then
             lblStatus.Text = "ServerControl can't have items."
             CType(sender, DropDownList).SelectedIndex = 0
-        ElseIf itemCaption = "Separator" And nbOfSub > 0 Then
+        ElseIf itemType = "Separator" And nbOfSub > 0 Then
             lblStatus.Text = "Separator can't have items."
             CType(sender, DropDownList).SelectedIndex = 0
         Else
-            SetItemProperty(controlID, itemCaption)
+            SetItemProperty(controlID, itemType)
             LoadItemProperties(selectedItemID)
         End If
     End Sub
